@@ -42,7 +42,7 @@ Public Class ConsoleTests
         Send(13)
         Send(2, AscW("h"), AscW("X"))
         Dim wrong = Packet("gZZ")
-        wrong(3) = 40
+        wrong(4) += 1
         Send(wrong)
         Send(Packet("hAB"))
         Assert.Single(Ready)
