@@ -808,9 +808,11 @@ Public Class clsConsole
                         If b(6) = 58 Then
                             b(6) = 32
                         End If
-                        ' Leaving here skips the DataReady below, even when the value in b(4..5)
-                        ' was already stored in Data_Fields above.
-                        If Not IsNumeric(Chr(b(6))) Then Exit Sub
+                        ' Leaving here still raises DataReady when the value in b(4..5) changed.
+                        If Not IsNumeric(Chr(b(6))) Then
+                            If bDataChanged = True Then RaiseEvent DataReady(Data_Fields)
+                            Exit Sub
+                        End If
 
                         'HOME  -- 21 -26 and GUEST 39 - 44
                         If b(2) = 72 Then

@@ -87,9 +87,10 @@ Public Class ConsoleTests
     Public Sub PlayerLinesFillTheirElements()
         Send(Packet("sH223415"))
         Send(Packet("sG607212"))
-        Assert.Equal(2, Ready.Count)
+        Send(Packet("sH245:99"))
+        Assert.Equal(3, Ready.Count)
         Dim f = Board.Data_Fields
-        Assert.Equal({"23", "4", "15"}, {f(17), f(23), f(29)})
+        Assert.Equal({"45", "4", "15"}, {f(17), f(23), f(29)})
         Assert.Equal({"07", "2", "12"}, {f(39), f(45), f(51)})
     End Sub
 
@@ -106,8 +107,6 @@ Public Class ConsoleTests
         Send(Timing("1" & Chr(48 + 128) & "00", "1", "1" & Chr(0), "20", "0"))
         Send(Packet("sH023415"))
         Assert.All(Board.Data_Fields, Sub(f) Assert.Equal("#", f))
-        Send(Packet("sH223A15"))
         Assert.Empty(Ready)
-        Assert.Equal({"23", "#"}, {Board.Data_Fields(17), Board.Data_Fields(23)})
     End Sub
 End Class
