@@ -246,7 +246,6 @@ Public Class clsConsole
         Dim iSum As Integer
         Dim iInd As Integer
         Dim ByteValue As Integer 'It can temporily be 256
-        Dim bRV As Byte
 
         'Sum the bytes, tricky part: Don't go all way to ETX
         For iInd = 0 To b.Length - 3 'This is the reason the packet is passed "PRE-STRIPPED" of stuff after ETX
@@ -262,8 +261,7 @@ Public Class clsConsole
             'We have to bump up the packet value
             ByteValue = ByteValue + 32
         End If
-        bRV = CByte(ByteValue)
-        Return bRV
+        Return CByte(ByteValue)
     End Function
     ''' <summary>
     ''' Decodes one checksum-valid packet by its type byte b(1): 't' timing, 's' player line,
@@ -280,9 +278,7 @@ Public Class clsConsole
         'Discover any of the NEW EVENTS and RAISE ALL DATA EVENTS for each unique DATA EVENT discovered
         Dim IterationCount As Integer
         Dim sResv(0) As String
-        Dim ByteValue As Byte
         Dim i As Integer
-        Dim bByteHolder As Byte() ' Array
         Dim bBitHolder As System.Collections.BitArray
 
         'The only real byte that might have different names in the print out would Probably be
@@ -299,7 +295,7 @@ Public Class clsConsole
             ' Every slot starts as an empty string, so a field this packet does not fill compares
             ' as empty.
             For ir = 0 To IterationCount
-                sResv(ir) = New String(Chr(0), 0)
+                sResv(ir) = ""
 
             Next
         Else
@@ -1260,7 +1256,7 @@ Public Class clsConsole
         If b < 48 Then 'Est no good it is NOT around here
             'Do Nothing
         Else
-            b = CInt(b) - 48
+            b = b - 48
             'Should get the absolute last two digits except
             barray(0) = b
             ' Example: b = '5' (53), minus 48 is 5 (binary 0101). That gives element 0 "1",
