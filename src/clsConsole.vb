@@ -762,12 +762,12 @@ Public Class clsConsole
                 Dim bDataChanged As Boolean = False
                 If b.Length > 8 Then
                     If IsNumeric(Chr(b(3))) Then
-                        Dim iPlayerNumber As Integer
+                        Dim iFloorPosition As Integer
                         ' Position 0 ends the packet with nothing stored. For home, positions 1 to
                         ' 6 map to elements 16 to 21, 22 to 27 and 28 to 33. For guest they map to
                         ' 34 to 39, 40 to 45 and 46 to 51.
-                        iPlayerNumber = Val(Chr(b(3)))
-                        Select Case iPlayerNumber
+                        iFloorPosition = Val(Chr(b(3)))
+                        Select Case iFloorPosition
                             Case 0
                                 Exit Sub
                             Case 3
@@ -788,15 +788,15 @@ Public Class clsConsole
                         If b(2) = 72 Then
                             ' then it is a home team
                             ' full tol
-                            sResv(15 + iPlayerNumber) = Chr(b(4)) & Chr(b(5))
-                            If Data_Fields(15 + iPlayerNumber) <> sResv(15 + iPlayerNumber) Then
-                                Data_Fields(15 + iPlayerNumber) = sResv(15 + iPlayerNumber)
+                            sResv(15 + iFloorPosition) = Chr(b(4)) & Chr(b(5))
+                            If Data_Fields(15 + iFloorPosition) <> sResv(15 + iFloorPosition) Then
+                                Data_Fields(15 + iFloorPosition) = sResv(15 + iFloorPosition)
                                 bDataChanged = True
                             End If
                         ElseIf b(2) = 71 Then
-                            sResv(33 + iPlayerNumber) = Chr(b(4)) & Chr(b(5))
-                            If Data_Fields(33 + iPlayerNumber) <> sResv(33 + iPlayerNumber) Then
-                                Data_Fields(33 + iPlayerNumber) = sResv(33 + iPlayerNumber)
+                            sResv(33 + iFloorPosition) = Chr(b(4)) & Chr(b(5))
+                            If Data_Fields(33 + iFloorPosition) <> sResv(33 + iFloorPosition) Then
+                                Data_Fields(33 + iFloorPosition) = sResv(33 + iFloorPosition)
                                 bDataChanged = True
                             End If
                         End If
@@ -812,15 +812,15 @@ Public Class clsConsole
 
                         'HOME  -- 21 -26 and GUEST 39 - 44
                         If b(2) = 72 Then
-                            sResv(21 + iPlayerNumber) = Chr(b(6))
-                            If Data_Fields(21 + iPlayerNumber) <> sResv(21 + iPlayerNumber) Then
-                                Data_Fields(21 + iPlayerNumber) = sResv(21 + iPlayerNumber)
+                            sResv(21 + iFloorPosition) = Chr(b(6))
+                            If Data_Fields(21 + iFloorPosition) <> sResv(21 + iFloorPosition) Then
+                                Data_Fields(21 + iFloorPosition) = sResv(21 + iFloorPosition)
                                 bDataChanged = True
                             End If
                         ElseIf b(2) = 71 Then
-                            sResv(39 + iPlayerNumber) = Chr(b(6))
-                            If Data_Fields(39 + iPlayerNumber) <> sResv(39 + iPlayerNumber) Then
-                                Data_Fields(39 + iPlayerNumber) = sResv(39 + iPlayerNumber)
+                            sResv(39 + iFloorPosition) = Chr(b(6))
+                            If Data_Fields(39 + iFloorPosition) <> sResv(39 + iFloorPosition) Then
+                                Data_Fields(39 + iFloorPosition) = sResv(39 + iFloorPosition)
                                 bDataChanged = True
                             End If
                         End If
@@ -836,15 +836,15 @@ Public Class clsConsole
                         End If
 
                         If b(2) = 72 Then
-                            sResv(27 + iPlayerNumber) = Chr(b(7)) & Chr(b(8))
-                            If Data_Fields(27 + iPlayerNumber) <> sResv(27 + iPlayerNumber) Then
-                                Data_Fields(27 + iPlayerNumber) = sResv(27 + iPlayerNumber)
+                            sResv(27 + iFloorPosition) = Chr(b(7)) & Chr(b(8))
+                            If Data_Fields(27 + iFloorPosition) <> sResv(27 + iFloorPosition) Then
+                                Data_Fields(27 + iFloorPosition) = sResv(27 + iFloorPosition)
                                 bDataChanged = True
                             End If
                         ElseIf b(2) = 71 Then
-                            sResv(45 + iPlayerNumber) = Chr(b(7)) & Chr(b(8))
-                            If Data_Fields(45 + iPlayerNumber) <> sResv(45 + iPlayerNumber) Then
-                                Data_Fields(45 + iPlayerNumber) = sResv(45 + iPlayerNumber)
+                            sResv(45 + iFloorPosition) = Chr(b(7)) & Chr(b(8))
+                            If Data_Fields(45 + iFloorPosition) <> sResv(45 + iFloorPosition) Then
+                                Data_Fields(45 + iFloorPosition) = sResv(45 + iFloorPosition)
                                 bDataChanged = True
                             End If
                         End If
