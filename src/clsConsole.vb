@@ -541,18 +541,18 @@ Public Class clsConsole
 
                 'Home Possesion Goes into element 8
                 'Guest Possession goes into element 9
-                Dim sHome_GuestPoss(3) As String
+                Dim sHomeTeamValues(3) As String
                 ' From b(16), element 0 of the result becomes HomePossession and element 3 becomes
                 ' Home20sTOL. Elements 1 and 2 are not used.
-                sHome_GuestPoss = ExtractTeamValues(b(16)) 'Possession value
-                sResv(8) = sHome_GuestPoss(0) 'this is the home possession value 1 = home  0 = guest
-                sResv(13) = sHome_GuestPoss(3)
-                Dim sHome_GuestBonus(3) As String
+                sHomeTeamValues = ExtractTeamValues(b(16)) 'Possession value
+                sResv(8) = sHomeTeamValues(0) 'this is the home possession value 1 = home  0 = guest
+                sResv(13) = sHomeTeamValues(3)
+                Dim sGuestTeamValues(3) As String
                 ' From b(17), element 0 of the result becomes GuestPossession and element 3
                 ' becomes Guest20sTOL.
-                sHome_GuestBonus = ExtractTeamValues(b(17))
-                sResv(9) = sHome_GuestBonus(0)
-                sResv(14) = sHome_GuestBonus(3)
+                sGuestTeamValues = ExtractTeamValues(b(17))
+                sResv(9) = sGuestTeamValues(0)
+                sResv(14) = sGuestTeamValues(3)
 
                 'This couls be a hack, but if the AskLORDENOR changes code aain, 
                 'might just want to change this variable
