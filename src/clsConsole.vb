@@ -38,7 +38,7 @@ Public Class clsConsole
         InPacket = 2
         EndReached = 3
     End Enum
-    Public SerialBaudRate As Integer = 9600
+    Public SerialBaudRate As Integer = SerialPortInfo._Baud
     Public mySerialPortInfo As SerialPortInfo
     Public ConsoleDescription As String = "DRARIFEN-05-27"
     ''' <summary>
